@@ -211,7 +211,7 @@ class Session(socketserver.BaseRequestHandler):
                                     'The login failed.')
         name, self.db = self.server.catalogs[catalog.lower()]
         version = bytes([0x74, 0, 0, 4])
-        ack = token(0xAD, bytes([1]) + version + b_varchar('Microsoft SQL Server') + bytes([15, 0, 7, 208]))
+        ack = token(0xAD, bytes([1]) + version + b_varchar('sqlserver-stub') + bytes([15, 0, 7, 208]))
         return (envchange(1, b_varchar(name), b_varchar('')) + envchange(7, bytes([5]) + COLLATION, b'\0')
                 + ack + envchange(4, b_varchar('4096'), b_varchar('4096')) + done())
 

@@ -16,7 +16,8 @@ Public Class Form1Tests
         If values Is Nothing Then Return
         Dim verbindung = Registry.CurrentUser.CreateSubKey(Key & "\datenbanken\" & database & "\Verbindung")
         For Each value In values
-            verbindung.SetValue(value.Split("="c)(0), value.Split("="c)(1))
+            Dim pair = value.Split({"="c}, 2)
+            verbindung.SetValue(pair(0), pair(1))
         Next
     End Sub
 
