@@ -227,7 +227,7 @@ class Session(socketserver.BaseRequestHandler):
             name = request.text(request.unpack('<B'))
             request.take(1)
             values.append((name.lstrip('@'), request.value()))
-        # @stmt and @params come first; the declarations in @params are SQLite's to infer.
+        # @stmt and @params come first; @params only declares types, which SQLite does without.
         return self.execute(values[0][1], dict(values[2:]))
 
     def execute(self, statement, parameters):
