@@ -57,10 +57,12 @@ Public Class FrmdemoTests
             End Sub)
     End Sub
 
-    <Fact>
-    Public Sub LeavesTheFieldBlankWhereNoRowMatches()
-        Run(",9999,12,3", StandIns.Password,
-            Sub(demo) Assert.DoesNotContain("Schmidt", WaitForWindows("9999", "Kaufvertrag vom 01.03.2026")))
+    <Theory>
+    <InlineData("9999")>
+    <InlineData("4712")>
+    Public Sub LeavesTheFieldBlankWhereNoRowMatchesOrTheValueIsNull(az As String)
+        Run("," & az & ",12,3", StandIns.Password,
+            Sub(demo) Assert.DoesNotContain("Schmidt", WaitForWindows(az, "Kaufvertrag vom 01.03.2026")))
     End Sub
 
     <Fact>

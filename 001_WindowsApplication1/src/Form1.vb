@@ -46,20 +46,22 @@ Public Class Form1
 
         Dim NetAdoCnnStr2 As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
 
-        For Each sValue In rkKey.GetValueNames()
-            Dim sValueData As String = rkKey.GetValue(sValue).ToString()
-            Select Case sValue
-                ' Only these five keywords are copied, and all other values under the key are
-                ' skipped, since the builder throws on keywords it does not know.
-                Case "Data Source", "Integrated Security", "Initial Catalog", "User Id", "Password"
-                    NetAdoCnnStr2.Add(sValue, sValueData)
-                Case Else
-            End Select
-        Next
+        Try
+            For Each sValue In rkKey.GetValueNames()
+                Dim sValueData As String = rkKey.GetValue(sValue).ToString()
+                Select Case sValue
+                    ' Only these five keywords are copied, and all other values under the key are
+                    ' skipped, since the builder throws on keywords it does not know.
+                    Case "Data Source", "Integrated Security", "Initial Catalog", "User Id", "Password"
+                        NetAdoCnnStr2.Add(sValue, sValueData)
+                    Case Else
+                End Select
+            Next
 
-        NetAdoCnnStr = NetAdoCnnStr2.ToString()
-
-        rkKey.Close()
+            NetAdoCnnStr = NetAdoCnnStr2.ToString()
+        Finally
+            rkKey.Close()
+        End Try
 
         Dim NetAdoCnn As New SqlConnection(NetAdoCnnStr)
         Try

@@ -43,19 +43,22 @@ Public Class frmdemo
         keyNames = myKey.GetValueNames()
         Dim value As String
         Dim key As String
-        For Each key In keyNames
-            value = myKey.GetValue(key).ToString()
-            Select Case key
-                ' Only these five values are copied. Any other value under the key is skipped,
-                ' because Add rejects keywords it does not know.
-                Case "Data Source", "Integrated Security", "Initial Catalog", "User Id", "Password"
-                    conStr.Add(key, value)
-                Case Else
-                    ' auslassen
-            End Select
-        Next
-        NetAdoCnnStr = conStr.ToString()
-        myKey.Close()
+        Try
+            For Each key In keyNames
+                value = myKey.GetValue(key).ToString()
+                Select Case key
+                    ' Only these five values are copied. Any other value under the key is skipped,
+                    ' because Add rejects keywords it does not know.
+                    Case "Data Source", "Integrated Security", "Initial Catalog", "User Id", "Password"
+                        conStr.Add(key, value)
+                    Case Else
+                        ' auslassen
+                End Select
+            Next
+            NetAdoCnnStr = conStr.ToString()
+        Finally
+            myKey.Close()
+        End Try
 
         Dim verbindung As SqlConnection
         verbindung = New SqlConnection(NetAdoCnnStr)
@@ -94,35 +97,39 @@ Public Class frmdemo
         dataAdapter.SelectCommand.Parameters.AddWithValue("@aktenzeichen", Az)
 
         Dim Akte As New DataTable
-        verbindung.Open()
-        dataAdapter.Fill(Akte)
-        ' With no matching row, the label stays blank.
-        If Akte.Rows.Count > 0 Then
-            lblAktenbezeichnung.Text = Akte.Rows(0)("Kurzrubrum")
-        End If
-        verbindung.Close()
+        Try
+            verbindung.Open()
+            dataAdapter.Fill(Akte)
+            ' With no matching row, the label stays blank.
+            If Akte.Rows.Count > 0 Then
+                lblAktenbezeichnung.Text = Akte.Rows(0)("Kurzrubrum").ToString()
+            End If
+            verbindung.Close()
 
-        dataAdapter = New SqlDataAdapter("SELECT * FROM adressen WHERE id=@id", verbindung)
-        dataAdapter.SelectCommand.Parameters.AddWithValue("@id", Adress)
-        Dim Addresse As New DataTable
-        verbindung.Open()
-        dataAdapter.Fill(Addresse)
-        If Addresse.Rows.Count > 0 Then
-            lblVollername.Text = Addresse.Rows(0)("Vollername")
-        End If
-        verbindung.Close()
-        dataAdapter = New SqlDataAdapter("SELECT * FROM aktenbeteiligte WHERE id=@id", verbindung)
-        dataAdapter.SelectCommand.Parameters.AddWithValue("@id", Abi)
-        Dim Aktenbeteiligter As New DataTable
-        verbindung.Open()
-        dataAdapter.Fill(Aktenbeteiligter)
-        If Aktenbeteiligter.Rows.Count > 0 Then
-            lblBetreff.Text = Aktenbeteiligter.Rows(0)("betreff")
-        End If
-        verbindung.Close()
+            dataAdapter = New SqlDataAdapter("SELECT * FROM adressen WHERE id=@id", verbindung)
+            dataAdapter.SelectCommand.Parameters.AddWithValue("@id", Adress)
+            Dim Addresse As New DataTable
+            verbindung.Open()
+            dataAdapter.Fill(Addresse)
+            If Addresse.Rows.Count > 0 Then
+                lblVollername.Text = Addresse.Rows(0)("Vollername").ToString()
+            End If
+            verbindung.Close()
+            dataAdapter = New SqlDataAdapter("SELECT * FROM aktenbeteiligte WHERE id=@id", verbindung)
+            dataAdapter.SelectCommand.Parameters.AddWithValue("@id", Abi)
+            Dim Aktenbeteiligter As New DataTable
+            verbindung.Open()
+            dataAdapter.Fill(Aktenbeteiligter)
+            If Aktenbeteiligter.Rows.Count > 0 Then
+                lblBetreff.Text = Aktenbeteiligter.Rows(0)("betreff").ToString()
+            End If
+            verbindung.Close()
 
-        dataAdapter.Dispose()
-        Aktenbeteiligter.Dispose()
+            dataAdapter.Dispose()
+            Aktenbeteiligter.Dispose()
+        Finally
+            verbindung.Dispose()
+        End Try
     End Sub
     
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
