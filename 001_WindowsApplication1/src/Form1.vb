@@ -44,7 +44,7 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim NetAdoCnnStr2 As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
+        Dim NetAdoCnnStrBuilder As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
 
         Try
             For Each sValue In rkKey.GetValueNames()
@@ -53,12 +53,12 @@ Public Class Form1
                     ' Only these five keywords are copied, and all other values under the key are
                     ' skipped, since the builder throws on keywords it does not know.
                     Case "Data Source", "Integrated Security", "Initial Catalog", "User Id", "Password"
-                        NetAdoCnnStr2.Add(sValue, sValueData)
+                        NetAdoCnnStrBuilder.Add(sValue, sValueData)
                     Case Else
                 End Select
             Next
 
-            NetAdoCnnStr = NetAdoCnnStr2.ToString()
+            NetAdoCnnStr = NetAdoCnnStrBuilder.ToString()
         Finally
             rkKey.Close()
         End Try
