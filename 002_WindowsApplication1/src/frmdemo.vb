@@ -15,7 +15,7 @@ Public Class frmdemo
     Friend sDatabaseKey As String
 
     Private NetAdoCnnStr As String
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmdemo_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim sLastUsedDatabase As String
         Dim myKey As RegistryKey
         ' Iniwerte aus der Registry lesen und initialisieren:
